@@ -113,7 +113,7 @@ Public Class VISAExampleTests
     Public Sub GetReadings_InstrumentError_IsShownAndEndsTheProgram()
         File.WriteAllLines(Readings, {"1.5", "overload"})
         StartApp()
-        Xdo("search --onlyvisible --name ""^Get Readings$"" mousemove --window %1 10 10 click 1")
+        Xdo("search --sync --onlyvisible --name ""^Get Readings$"" mousemove --window %1 10 10 click 1")
         Xdo("search --sync --onlyvisible --name ""^App$"" windowfocus --sync key Return")
         Assert.True(App.WaitForExit(10000))
     End Sub
@@ -121,7 +121,7 @@ Public Class VISAExampleTests
     <Fact>
     Public Sub Exit_EndsTheProgram()
         StartApp()
-        Xdo("search --onlyvisible --name ""^Exit$"" mousemove --window %1 10 10 click 1")
+        Xdo("search --sync --onlyvisible --name ""^Exit$"" mousemove --window %1 10 10 click 1")
         Assert.True(App.WaitForExit(10000))
     End Sub
 End Class
