@@ -62,15 +62,17 @@ Public Module visa32
 
     ' Hands the text to the instrument as it stands.
     Public Function viPrintf(ByVal vi As Integer, ByVal writeFmt As String) As Integer
-        If InstrumentOf(vi) Is Nothing Then Return VI_ERROR_INV_OBJECT
-        InstrumentOf(vi).Write(writeFmt)
+        Dim instrument As Meter3458A = InstrumentOf(vi)
+        If instrument Is Nothing Then Return VI_ERROR_INV_OBJECT
+        instrument.Write(writeFmt)
         Return VI_SUCCESS
     End Function
 
     ' Puts the instrument's pending reply, terminator included, into arg.
     Public Function viScanf(ByVal vi As Integer, ByVal readFmt As String, ByVal arg As StringBuilder) As Integer
-        If InstrumentOf(vi) Is Nothing Then Return VI_ERROR_INV_OBJECT
-        Dim reply As String = InstrumentOf(vi).Read()
+        Dim instrument As Meter3458A = InstrumentOf(vi)
+        If instrument Is Nothing Then Return VI_ERROR_INV_OBJECT
+        Dim reply As String = instrument.Read()
         If reply Is Nothing Then Return VI_ERROR_TMO
         arg.Append(reply)
         Return VI_SUCCESS
