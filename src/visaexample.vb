@@ -155,6 +155,7 @@ Public Class VISAExample
         Try
             ' If already connected to instrument, close port to instrument
             If connected = True Then errorStatus = visa32.viClose(vi)
+            If connected = True Then errorStatus = visa32.viClose(videfaultRM)
             ' Open a communications session with the instrument
             errorStatus = visa32.viOpenDefaultRM(videfaultRM)
             ' The address box is upper-cased and suffixed, e.g. "gpib0::22" becomes
@@ -162,6 +163,7 @@ Public Class VISAExample
             errorStatus = visa32.viOpen(videfaultRM, UCase(ioType.Text) & "::INSTR", 0, 0, vi)
             If errorStatus < 0 Then
                 MsgBox("Unable to Open port; check address")
+                errorStatus = visa32.viClose(videfaultRM)
                 ioType.Text = "GPIB0::22"
                 ioType.Refresh()
                 connected = False
@@ -179,6 +181,8 @@ Public Class VISAExample
             ' and the address box is reset to the default.
             If InStr(ID, "3458A") = 0 Then
                 MsgBox("Incorrect instrument addressed; use the correct address.")
+                errorStatus = visa32.viClose(vi)
+                errorStatus = visa32.viClose(videfaultRM)
                 ioType.Text = "GPIB0::22"
                 ioType.Refresh()
                 connected = False
