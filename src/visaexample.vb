@@ -154,8 +154,10 @@ Public Class VISAExample
 
         Try
             ' If already connected to instrument, close port to instrument
-            If connected = True Then errorStatus = visa32.viClose(vi)
-            If connected = True Then errorStatus = visa32.viClose(videfaultRM)
+            If connected = True Then
+                errorStatus = visa32.viClose(vi)
+                errorStatus = visa32.viClose(videfaultRM)
+            End If
             ' Open a communications session with the instrument
             errorStatus = visa32.viOpenDefaultRM(videfaultRM)
             ' The address box is upper-cased and suffixed, e.g. "gpib0::22" becomes
