@@ -325,7 +325,7 @@ Public Class VISAExample
         Exit Sub
     End Sub
 
-    Private Sub RadioButton1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Post.CheckedChanged
+    Private Sub Post_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Post.CheckedChanged
         Exit Sub
     End Sub
 End Class
